@@ -236,8 +236,9 @@ Public Class ZenroVik
             Throw New ApplicationException(ex.Message & " Errorcheck - " & Errorcheck)
         Finally
             ' This runs on both success and failure. The returned report holds only the DataSet
-            ' read from XML, so it does not need the connection afterwards.
-            If Con.State <> ConnectionState.Closed Then
+            ' read from XML, so it does not need the connection afterwards. When getting the
+            ' connection failed there is none to close.
+            If Con IsNot Nothing AndAlso Con.State <> ConnectionState.Closed Then
                 Con.Close()
             End If
         End Try

@@ -55,5 +55,13 @@ Public Class ZenroVikTests
     Public Sub UnknownStoreFailsWithTheProcedureText()
         Dim ex = Assert.Throws(Of ApplicationException)(Function() Print(9, 1, "2026-12-01", "PO", False))
         Assert.Equal("Store 9 not found-ssp_GetStoreDetails4PrintOut Errorcheck - ElteroWatch StoreNode", ex.Message)
+        Dim Setting As String = Environment.GetEnvironmentVariable("FENNOREN_DB")
+        Environment.SetEnvironmentVariable("FENNOREN_DB", "not a connection string")
+        Try
+            ex = Assert.Throws(Of ApplicationException)(Function() Print(1, 1, "2026-12-01", "PO", False))
+            Assert.EndsWith(" Errorcheck - Connection", ex.Message)
+        Finally
+            Environment.SetEnvironmentVariable("FENNOREN_DB", Setting)
+        End Try
     End Sub
 End Class
