@@ -109,8 +109,7 @@ Public Class ZenroVik
 
             Dim StoreAddress As New StringBuilder
 
-            Dim ClnName As String = Setup.GetClientName(Con)
-            ClientName = ClnName
+            ClientName = Setup.GetClientName(Con)
             StoreAddress.Append(ClientName & vbCrLf)
 
             Errorcheck = "ElteroWatch StoreNode"
