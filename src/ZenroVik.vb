@@ -209,8 +209,8 @@ Public Class ZenroVik
             ' The MRP total is summed over all product rows and formatted with the store
             ' precision. For example, rows of 120.5 and 79.5 give 200. With no product rows the
             ' total is 0.
-            For Each rows As Object In ds.Tables(0).Rows
-                TotalMRP += rows("MRP")
+            For Each Row As Object In ds.Tables(0).Rows
+                TotalMRP += Row("MRP")
             Next
 
             MWPO.lblTotMRP.Text = Format(TotalMRP, PrecisionMRP)
