@@ -223,10 +223,10 @@ Public Class ZenroVik
             MWPO.DataMember = "Products"
             MWPO.cellSNo.DataBindings.Add("Text", ds, "Products.SNo")
             MWPO.cellCompanyName.DataBindings.Add("Text", ds, "Products.ProductName")
-            MWPO.lblMRP.DataBindings.Add("Text", ds, "ProductS.MRP")
+            MWPO.lblMRP.DataBindings.Add("Text", ds, "Products.MRP")
             MWPO.cellQty.DataBindings.Add("Text", ds, "Products.StockOrdered")
             MWPO.cellRate.DataBindings.Add("Text", ds, "Products.PurchasePrice")
-            MWPO.cellAmount.DataBindings.Add("Text", ds, "products.Amount")
+            MWPO.cellAmount.DataBindings.Add("Text", ds, "Products.Amount")
 
             Return MWPO
         Catch ex As Exception
