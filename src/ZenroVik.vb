@@ -35,8 +35,8 @@ Public Class ZenroVik
     Public Shared Precision As String
     Private PrecisionValue As String
     Private PrecisionText As String
-    Private PreciosionDataBind As String
-    Private PrecisionrXtraReports As String
+    Private PrecisionDataBind As String
+    Private PrecisionXtraReports As String
 
     ''' <summary>
     ''' Returns a filled RPOElteroWatch report. Every failure is rethrown as an
